@@ -489,10 +489,10 @@ L0:
         End If
 
     End Sub
-    Private Sub txtPriority_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub txtPriority_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtPriority.KeyUp
         HandlePriority()
     End Sub
-    Private Sub txtPriority_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub txtPriority_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtPriority.MouseUp
         HandlePriority()
     End Sub
     Private Sub btnInstall_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInstall.Click
