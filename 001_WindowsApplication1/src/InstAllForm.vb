@@ -613,7 +613,6 @@ L0:
         blnRealClick = False
         StartAction()
         With frmAddEdit
-            .Visible = True
             .Text = "Edit Rule"
             FillOutTheForm()
             ShowForm()
@@ -710,8 +709,8 @@ L0:
         btnEnable()
     End Sub
     Public Sub ShowForm()
-        ' ShowDialog throws for a form that is already visible, and cmdEdit_Click makes frmAddEdit
-        ' visible first. Hiding it here keeps the modal call valid.
+        ' ShowDialog throws for a form that is already visible. Hiding it here keeps the modal call
+        ' valid.
         frmAddEdit.Visible = False
         frmAddEdit.ShowDialog()
     End Sub

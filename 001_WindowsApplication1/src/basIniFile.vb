@@ -29,6 +29,16 @@ Module basIniFile
         ByVal lpString As String, ByVal lpFileName As String) _
         As Integer
 
+    ''' <summary>
+    ''' The same entry point for the calls that pass a null key or value, which Mono can't pass
+    ''' through the Declare above, whose strings come back by reference.
+    ''' </summary>
+    Private Declare Function WritePrivateProfileNullString _
+        Lib "kernel32" Alias "WritePrivateProfileStringA" _
+        (<MarshalAs(UnmanagedType.LPStr)> ByVal lpSectionName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, _
+        <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) _
+        As Integer
+
     'load the value for the specified key in the specified section.  The value is the default value if the key
     'is not found
     'INPUT: sSection:  Section to get the Value for. Case Insensitive.
@@ -90,7 +100,7 @@ Module basIniFile
         Dim lRet As Integer
 
         ' A null value makes the API delete the key.
-        lRet = WritePrivateProfileString(sSection, _
+        lRet = WritePrivateProfileNullString(sSection, _
                                              sKeyName, _
                                              vbNullString, _
                                              sIniFile)
@@ -101,7 +111,7 @@ Module basIniFile
         Dim lRet As Integer
 
         ' A null key name makes the API delete the whole section with all its keys.
-        lRet = WritePrivateProfileString(sSection, _
+        lRet = WritePrivateProfileNullString(sSection, _
                                          vbNullString, _
                                          vbNullString, _
                                          sIniFile)
