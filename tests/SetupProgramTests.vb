@@ -105,6 +105,7 @@ Public Class SetupProgramTests
                                            rule.cmdOK.PerformClick()
                                        End Sub, Sub() form.cmdAdd.PerformClick())
         Assert.Equal("New Rule", dialog.Text)
+        Assert.True(form.Enabled)
         Assert.Equal("[ChangeMessageClassPF RuleSet1]" & vbLf & "OrigMsgClass1=Report.IPM.Note.DR" & vbLf & "Action1=delete" & vbLf & "TargetMsgClass1=<NULL>" & vbLf, ReadRules())
         Assert.Equal({"1"}, Rows(form.ListView2, 0))
         form.Close()

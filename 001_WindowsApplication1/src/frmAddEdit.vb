@@ -115,7 +115,7 @@ Public Class frmAddEdit
             End If
         End If
 
-        Me.Hide()
+        Me.Close()
         ' The list is saved first and then reloaded from what was saved.
         SaveSettings(InstAllForm.ListView2)
         RestoreSettings(InstAllForm.ListView2)
@@ -128,7 +128,7 @@ Public Class frmAddEdit
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
-        Me.Hide()
+        Me.Close()
     End Sub
 
     ''' <summary>

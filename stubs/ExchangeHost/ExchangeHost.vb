@@ -52,21 +52,27 @@ Module ExchangeHost
         item.Fields.Update()
         Console.WriteLine("delivered " & itemURL)
 
+        ' The registrations are gathered first, as a sink may delete the delivered item.
         Dim folder As String = Path.Combine(Environment.GetEnvironmentVariable("EXCHANGE_STORE"), args(0).Replace("\"c, "/"c))
+        Dim sinkClasses As New Dictionary(Of String, String)
         For Each file As String In Directory.GetFiles(folder)
             Dim regURL As String = folderURL & "/" & Path.GetFileName(file)
             Dim reg As Record = OpenItem(regURL)
             If CStr(reg.Fields("DAV:contentclass").Value) = "urn:content-class:storeeventreg" AndAlso _
                Array.IndexOf(LCase(CStr(reg.Fields("http://schemas.microsoft.com/exchange/events/EventMethod").Value)).Split(";"c), "onsyncsave") >= 0 Then
-                Dim sink As IExStoreSyncEvents = CreateObject(CStr(reg.Fields("http://schemas.microsoft.com/exchange/events/SinkClass").Value))
-                sink.OnSyncSave(New EventInfo With {.Item = OpenItem(itemURL), .RegistrationURL = regURL}, itemURL, EVT_SYNC_BEGIN Or EVT_IS_DELIVERED Or EVT_NEW_ITEM)
-                If System.IO.File.Exists(Path.Combine(folder, Path.GetFileName(itemURL))) Then
-                    sink.OnSyncSave(New EventInfo With {.Item = OpenItem(itemURL), .RegistrationURL = regURL}, itemURL, EVT_SYNC_COMMITTED Or EVT_IS_DELIVERED Or EVT_NEW_ITEM)
-                End If
+                sinkClasses(regURL) = CStr(reg.Fields("http://schemas.microsoft.com/exchange/events/SinkClass").Value)
             End If
         Next
+        Dim itemFile As String = Path.Combine(folder, Path.GetFileName(itemURL))
+        For Each phase As Integer In New Integer() {EVT_SYNC_BEGIN, EVT_SYNC_COMMITTED}
+            For Each registration As KeyValuePair(Of String, String) In sinkClasses
+                If Not System.IO.File.Exists(itemFile) Then Exit For
+                Dim sink As IExStoreSyncEvents = CreateObject(registration.Value)
+                sink.OnSyncSave(New EventInfo With {.Item = OpenItem(itemURL), .RegistrationURL = registration.Key}, itemURL, phase Or EVT_IS_DELIVERED Or EVT_NEW_ITEM)
+            Next
+        Next
 
-        If System.IO.File.Exists(Path.Combine(folder, Path.GetFileName(itemURL))) Then
+        If System.IO.File.Exists(itemFile) Then
             Console.WriteLine("message class: " & CStr(OpenItem(itemURL).Fields(MessageClass).Value))
         Else
             Console.WriteLine("the item was deleted")
