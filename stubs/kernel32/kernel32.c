@@ -10,16 +10,24 @@
 #include <strings.h>
 #include <ctype.h>
 
+/* Opens the file, read with a backslash as a path separator. */
+static FILE *open_ini(const char *name, const char *mode)
+{
+    char *path = strdup(name), *p;
+    FILE *f;
+    for (p = path; *p; p++)
+        if (*p == '\\') *p = '/';
+    f = fopen(path, mode);
+    free(path);
+    return f;
+}
+
 /* The whole file as a string, or NULL when it can't be read. */
 static char *read_file(const char *name)
 {
-    char *path = strdup(name), *p, *text = NULL;
-    FILE *f;
+    FILE *f = open_ini(name, "rb");
+    char *text;
     long len;
-    for (p = path; *p; p++)
-        if (*p == '\\') *p = '/';
-    f = fopen(path, "rb");
-    free(path);
     if (!f) return NULL;
     fseek(f, 0, SEEK_END);
     len = ftell(f);
@@ -29,17 +37,6 @@ static char *read_file(const char *name)
     text[len] = 0;
     fclose(f);
     return text;
-}
-
-static FILE *open_for_write(const char *name)
-{
-    char *path = strdup(name), *p;
-    FILE *f;
-    for (p = path; *p; p++)
-        if (*p == '\\') *p = '/';
-    f = fopen(path, "wb");
-    free(path);
-    return f;
 }
 
 /* Trims blanks and the line end from both sides of [*start, *end). */
@@ -152,7 +149,7 @@ long WritePrivateProfileStringA(const char *section, const char *key, const char
     }
     fclose(mem);
     free(text);
-    f = open_for_write(file);
+    f = open_ini(file, "wb");
     if (!f) {
         free(out);
         return 0;
