@@ -34,15 +34,16 @@ Namespace System.Management.Automation
                     Dim folder As String = FolderOf(root, args("Identity"))
                     Dim entries As Dictionary(Of String, String) = ReadPermissions(folder)
                     Dim user As String = CStr(args("User"))
+                    Dim adding As Boolean = command.CommandText.StartsWith("Add", StringComparison.OrdinalIgnoreCase)
                     Dim rights As New List(Of String)
                     If entries.ContainsKey(user) Then
                         rights.AddRange(Split(entries(user), ", "))
-                    ElseIf command.CommandText.StartsWith("Remove", StringComparison.OrdinalIgnoreCase) Then
+                    ElseIf Not adding Then
                         Throw New InvalidOperationException("There is no existing permission entry found for user: " & user & ".")
                     End If
                     For Each right As String In CStr(args("AccessRights")).Split(","c)
                         rights.RemoveAll(Function(r) String.Compare(r, right.Trim(), True) = 0)
-                        If command.CommandText.StartsWith("Add", StringComparison.OrdinalIgnoreCase) Then rights.Add(right.Trim())
+                        If adding Then rights.Add(right.Trim())
                     Next
                     entries.Remove(user)
                     If rights.Count > 0 Then
