@@ -75,6 +75,22 @@ Public Class SetupProgramTests
     End Sub
 
     <Fact>
+    Public Sub WithoutTheSinkDllInstallIsOffAndTheErrorNamesIt()
+        NewStore()
+        Dim dll As String = Path.Combine(OutputFolder, "ChangeMessageClassPF.dll")
+        File.Move(dll, dll & ".away")
+        Try
+            Dim form As InstAllForm = OpenMainForm()
+            Assert.False(form.btnInstall.Enabled)
+            Assert.Contains("ChangeMessageClassPF.dll not found. COM+ object installation is impossible.", form.txtErr.Text)
+            Assert.True(form.Command3.Visible)
+            form.Close()
+        Finally
+            File.Move(dll & ".away", dll)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Job05_RulesLoadFromTheIniFileUpToTheFirstGap()
         NewStore()
         WriteRules()
