@@ -264,12 +264,17 @@ Public Class SetupProgramTests
     End Sub
 
     <Fact>
-    Public Sub Job14_ClearErrorsAndExit()
-        NewStore()
-        Dim form As InstAllForm = OpenMainForm()
-        form.txtErr.Text = "an error"
-        form.txtErr.Visible = True
-        form.Command3.Visible = True
+    Public Sub Job14_ChangeErrorsGoToTheErrorBoxUntilClearErrors()
+        Dim store As String = NewStore("TEST Items")
+        Dim form As InstAllForm = Install(OpenMainForm())
+        form.ListView3.Items(0).Checked = True
+        ' The folder is deleted while the window is open.
+        Directory.Delete(Path.Combine(store, "TEST Items"))
+        form.btnChange.PerformClick()
+        Assert.Contains("TEST Items - ERROR", form.txtErr.Text)
+        Assert.True(form.txtErr.Visible AndAlso form.Command3.Visible)
+        Assert.False(form.ListView3.Items(0).Checked)
+        Assert.Equal(Color.Red, form.ListView3.Items(0).ForeColor)
         form.Command3.PerformClick()
         Assert.Equal("", form.txtErr.Text)
         Assert.False(form.txtErr.Visible OrElse form.Command3.Visible)

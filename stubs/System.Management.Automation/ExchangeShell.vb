@@ -1,6 +1,8 @@
 ' Stand-in for the Exchange management snap-in's cmdlets that the setup program runs, served from
 ' the Exchange store stand-in's folder (EXCHANGE_STORE): each directory a public folder, and the
 ' client permissions of a folder kept in its file ".permissions", a line each: user, tab, rights.
+' As with the cmdlets, a folder or a permission entry that isn't there is a non-terminating error:
+' the command writes no output and doesn't throw.
 Imports System.Collections.ObjectModel
 Imports System.IO
 
@@ -25,13 +27,16 @@ Namespace System.Management.Automation
                         results.Add(Make("Name", Path.GetFileName(folder), "ParentPath", identity.Substring(0, Math.Max(1, identity.LastIndexOf("\"c))), "Identity", identity))
                     Next
                 Case "get-publicfolderclientpermission"
-                    For Each entry As KeyValuePair(Of String, String) In ReadPermissions(FolderOf(root, args("Identity")))
+                    Dim folder As String = FolderOf(root, args("Identity"))
+                    If folder Is Nothing Then Exit Select
+                    For Each entry As KeyValuePair(Of String, String) In ReadPermissions(folder)
                         If Not args.ContainsKey("User") OrElse String.Compare(entry.Key, CStr(args("User")), True) = 0 Then
                             results.Add(Make("Identity", args("Identity"), "User", entry.Key, "AccessRights", entry.Value))
                         End If
                     Next
                 Case "add-publicfolderclientpermission", "remove-publicfolderclientpermission"
                     Dim folder As String = FolderOf(root, args("Identity"))
+                    If folder Is Nothing Then Exit Select
                     Dim entries As Dictionary(Of String, String) = ReadPermissions(folder)
                     Dim user As String = CStr(args("User"))
                     Dim adding As Boolean = command.CommandText.StartsWith("Add", StringComparison.OrdinalIgnoreCase)
@@ -39,7 +44,7 @@ Namespace System.Management.Automation
                     If entries.ContainsKey(user) Then
                         rights.AddRange(Split(entries(user), ", "))
                     ElseIf Not adding Then
-                        Throw New InvalidOperationException("There is no existing permission entry found for user: " & user & ".")
+                        Exit Select
                     End If
                     For Each right As String In CStr(args("AccessRights")).Split(","c)
                         rights.RemoveAll(Function(r) String.Compare(r, right.Trim(), True) = 0)
@@ -65,11 +70,10 @@ Namespace System.Management.Automation
             Return result
         End Function
 
-        ''' <summary>The directory of the folder that an identity such as \Sales\EU names.</summary>
+        ''' <summary>The directory of the folder that an identity such as \Sales\EU names, or Nothing.</summary>
         Private Function FolderOf(ByVal root As String, ByVal identity As Object) As String
             Dim folder As String = Path.Combine(root, CStr(identity).Trim("\"c).Replace("\"c, "/"c))
-            If Not Directory.Exists(folder) Then Throw New InvalidOperationException("The operation couldn't be performed because object '" & CStr(identity) & "' couldn't be found.")
-            Return folder
+            Return If(Directory.Exists(folder), folder, Nothing)
         End Function
 
         Private Function ReadPermissions(ByVal folder As String) As Dictionary(Of String, String)
