@@ -17,7 +17,10 @@ Module Harness
         Return name.Substring(name.LastIndexOf("\"c) + 1)
     End Function
 
-    ''' <summary>Makes a new store with these folders and points EXCHANGE_STORE at it.</summary>
+    ''' <summary>
+    ''' Makes a new store with these folders and points EXCHANGE_STORE at it, and COMADMIN_CATALOG
+    ''' at a COM+ catalog of its own, empty.
+    ''' </summary>
     Public Function NewStore(ByVal ParamArray folders() As String) As String
         Dim root As String = Path.Combine(Path.GetTempPath(), "store-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(root)
@@ -25,6 +28,7 @@ Module Harness
             Directory.CreateDirectory(Path.Combine(root, folder.Replace("\"c, "/"c)))
         Next
         Environment.SetEnvironmentVariable("EXCHANGE_STORE", root)
+        Environment.SetEnvironmentVariable("COMADMIN_CATALOG", root & ".catalog")
         Return root
     End Function
 
@@ -38,12 +42,8 @@ Module Harness
         Return If(File.Exists(IniFile), File.ReadAllText(IniFile).Replace(vbCrLf, vbLf), "")
     End Function
 
-    ''' <summary>Opens a new main window, with an empty COM+ catalog, and waits for its first activation.</summary>
+    ''' <summary>Opens a new main window and waits for its first activation.</summary>
     Public Function OpenMainForm() As InstAllForm
-        Dim apps As COMAdmin.COMAdminCatalogCollection = New COMAdmin.COMAdminCatalogClass().GetCollection("Applications")
-        Do While apps.Count > 0
-            apps.Remove(0)
-        Loop
         MyProject.Forms.InstAllForm = Nothing
         MyProject.Forms.frmAddEdit = Nothing
         Dim form As InstAllForm = MyProject.Forms.InstAllForm

@@ -55,21 +55,24 @@ Public Class SetupProgramTests
         Install(form)
         Assert.Equal(Installed, form.Label8.Text)
         Assert.False(form.txtPriority.Enabled)
-        ' The priority comes back from the component's constructor string.
-        form.txtPriority.Text = ""
-        Assert.True(basComPlus.CheckComPlusAppExists("ChangeMessageClassPF"))
-        Assert.Equal("123", form.txtPriority.Text)
         Assert.Equal("", form.txtErr.Text)
         form.Close()
     End Sub
 
     <Fact>
-    Public Sub Job04_UninstallRemovesTheComPlusApplication()
+    Public Sub Job04_InstallOutlivesTheWindowUntilUninstalled()
         NewStore()
-        Dim form As InstAllForm = Install(OpenMainForm())
+        Dim form As InstAllForm = OpenMainForm()
+        form.txtPriority.Text = "123"
+        Install(form).Close()
+        form = OpenMainForm()
+        Assert.Equal(Installed, form.Label8.Text)
+        Assert.Equal("123", form.txtPriority.Text)
         form.btnInstall.PerformClick()
         Assert.Equal("Install", form.btnInstall.Text)
-        Assert.False(basComPlus.CheckComPlusAppExists("ChangeMessageClassPF"))
+        form.Close()
+        form = OpenMainForm()
+        Assert.Equal("COM+ object ""ChangeMessageClassPF"" is not installed.", form.Label8.Text)
         Assert.Equal("Status: stopped. Reason: COM+ object is not installed.", form.ToolStripStatusLabel3.Text)
         form.Close()
     End Sub

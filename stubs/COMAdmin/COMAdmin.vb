@@ -1,13 +1,14 @@
-' Stand-in for the COM+ catalog (COMAdmin), with the members that basComPlus calls. The catalog
-' lives in the process, shared by every COMAdminCatalogClass, and starts empty: its applications,
-' each with the components that InstallComponent registered from a DLL's COM classes.
+' Stand-in for the COM+ catalog (COMAdmin), with the members that basComPlus calls. The catalog is
+' kept in a file, so that it outlives the program as COM+ does: the file that COMADMIN_CATALOG
+' names, else COMAdmin.catalog in the running program's folder. A line for each object: its
+' collection ("Applications", or "Components", tab, the application's ID), then each property's
+' name and value, all separated by tabs. A collection reads its objects when it is made and by
+' Populate, and writes them back by SaveChanges.
 Imports System.IO
 Imports System.Reflection
 
 Public Class COMAdminCatalogObject
     Private ReadOnly mValues As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
-    ''' <summary>An application's components.</summary>
-    Friend ReadOnly Components As New List(Of COMAdminCatalogObject)
 
     Friend Sub New(ByVal name As String)
         Value("Name") = name
@@ -15,6 +16,17 @@ Public Class COMAdminCatalogObject
         Value("ConstructionEnabled") = False
         Value("ConstructorString") = ""
     End Sub
+
+    ''' <summary>An object from the names and values of its line.</summary>
+    Friend Sub New(ByVal fields() As String)
+        For i As Integer = 0 To fields.Length - 2 Step 2
+            mValues(fields(i)) = fields(i + 1)
+        Next
+    End Sub
+
+    Friend Function Fields() As String
+        Return String.Join(vbTab, mValues.Select(Function(v) v.Key & vbTab & CStr(v.Value)))
+    End Function
 
     Public Property Value(ByVal propertyName As String) As Object
         Get
@@ -35,21 +47,33 @@ End Class
 Public Class COMAdminCatalogCollection
     Implements IEnumerable
 
-    Private ReadOnly mItems As List(Of COMAdminCatalogObject)
+    ''' <summary>What each line of this collection begins with.</summary>
+    Private ReadOnly mPrefix As String
+    Private mItems As List(Of COMAdminCatalogObject)
 
-    Friend Sub New(ByVal items As List(Of COMAdminCatalogObject))
-        mItems = items
+    Friend Sub New(ByVal collectionName As String)
+        mPrefix = collectionName & vbTab
+        Populate()
     End Sub
+
+    Private Shared Function CatalogFile() As String
+        Dim file As String = Environment.GetEnvironmentVariable("COMADMIN_CATALOG")
+        Return If(String.IsNullOrEmpty(file), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "COMAdmin.catalog"), file)
+    End Function
+
+    Private Shared Function ReadCatalog() As String()
+        Return If(File.Exists(CatalogFile()), File.ReadAllLines(CatalogFile()), New String() {})
+    End Function
 
     ''' <summary>"Components" of the application whose ID is the key.</summary>
     Public Function GetCollection(ByVal collectionName As String, ByVal objectKey As Object) As Object
         Dim app As COMAdminCatalogObject = mItems.Find(Function(a) String.Compare(CStr(a.Value("ID")), CStr(objectKey), True) = 0)
         If app Is Nothing OrElse collectionName <> "Components" Then Throw New ArgumentException("No collection " & collectionName & " for " & CStr(objectKey))
-        Return New COMAdminCatalogCollection(app.Components)
+        Return New COMAdminCatalogCollection("Components" & vbTab & CStr(app.Value("ID")))
     End Function
 
-    ''' <summary>The collection shows the catalog itself, so there is nothing to read again.</summary>
     Public Sub Populate()
+        mItems = ReadCatalog().Where(Function(l) l.StartsWith(mPrefix)).Select(Function(l) New COMAdminCatalogObject(l.Substring(mPrefix.Length).Split(CChar(vbTab)))).ToList()
     End Sub
 
     Public ReadOnly Property Count() As Integer
@@ -74,8 +98,14 @@ Public Class COMAdminCatalogCollection
         mItems.RemoveAt(lIndex)
     End Sub
 
-    ''' <summary>Changes are in the catalog already; returns how many objects it holds here.</summary>
+    ''' <summary>
+    ''' Writes this collection's objects in place of those in the file; the components of an
+    ''' application that is gone go with it. Returns how many objects the collection holds.
+    ''' </summary>
     Public Function SaveChanges() As Integer
+        Dim others As IEnumerable(Of String) = ReadCatalog().Where(Function(l) Not l.StartsWith(mPrefix))
+        If mPrefix = "Applications" & vbTab Then others = others.Where(Function(l) mItems.Exists(Function(a) l.StartsWith("Components" & vbTab & CStr(a.Value("ID")) & vbTab)))
+        File.WriteAllLines(CatalogFile(), others.Concat(mItems.Select(Function(o) mPrefix & o.Fields())))
         Return mItems.Count
     End Function
 
@@ -85,30 +115,30 @@ Public Class COMAdminCatalogCollection
 End Class
 
 Public Class COMAdminCatalog
-    Private Shared ReadOnly Applications As New List(Of COMAdminCatalogObject)
-
     Public Function GetCollection(ByVal collectionName As String) As Object
         If collectionName <> "Applications" Then Throw New ArgumentException("No collection " & collectionName)
-        Return New COMAdminCatalogCollection(Applications)
+        Return New COMAdminCatalogCollection(collectionName)
     End Function
 
     Private Function FindApplication(ByVal name As String) As COMAdminCatalogObject
-        Dim app As COMAdminCatalogObject = Applications.Find(Function(a) String.Compare(CStr(a.Name), name, True) = 0)
+        Dim app As COMAdminCatalogObject = New COMAdminCatalogCollection("Applications").Cast(Of COMAdminCatalogObject).FirstOrDefault(Function(a) String.Compare(CStr(a.Name), name, True) = 0)
         If app Is Nothing Then Throw New ArgumentException("The application " & name & " is not in the catalog.")
         Return app
     End Function
 
     ''' <summary>
-    ''' Registers a component for each COM class of the DLL, named by the class's full name; a bare
-    ''' file name is looked for in the program's folder.
+    ''' Registers a component for each COM class of the DLL, named by the class's full name, and
+    ''' saves them at once; a bare file name is looked for in the program's folder.
     ''' </summary>
     Public Sub InstallComponent(ByVal bstrApplIdOrName As String, ByVal bstrDLL As String, ByVal bstrTLB As String, ByVal bstrPSDLL As String)
         Dim app As COMAdminCatalogObject = FindApplication(bstrApplIdOrName)
         Dim dll As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, bstrDLL)
         If Not File.Exists(dll) Then Throw New FileNotFoundException("The file " & bstrDLL & " was not found.", dll)
+        Dim components As New COMAdminCatalogCollection("Components" & vbTab & CStr(app.Value("ID")))
         For Each t As Type In Assembly.LoadFrom(dll).GetTypes()
-            If t.IsDefined(GetType(ComClassAttribute), False) Then app.Components.Add(New COMAdminCatalogObject(t.FullName))
+            If t.IsDefined(GetType(ComClassAttribute), False) Then CType(components.Add(), COMAdminCatalogObject).Value("Name") = t.FullName
         Next
+        components.SaveChanges()
     End Sub
 
     Public Sub RefreshComponents()
