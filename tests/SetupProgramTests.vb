@@ -209,26 +209,40 @@ Public Class SetupProgramTests
         form.Close()
     End Sub
 
+    ''' <summary>Clicks a row's check box through the list's own mouse handling, the way Mono takes a user's click.</summary>
+    Private Shared Sub ClickCheckBox(ByVal list As ListView, ByVal index As Integer)
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim rows As Control = CType(GetType(ListView).GetField("item_control", flags).GetValue(list), Control)
+        Dim box As Rectangle = CType(GetType(ListViewItem).GetProperty("CheckRectReal", flags).GetValue(list.Items(index), Nothing), Rectangle)
+        Dim click As New MouseEventArgs(MouseButtons.Left, 1, box.X + box.Width \ 2, box.Y + box.Height \ 2, 0)
+        Raise(rows, "OnMouseDown", click)
+        Raise(rows, "OnMouseUp", click)
+        Application.DoEvents()
+    End Sub
+
     <Fact>
     Public Sub Job12_OnlyBoldFoldersCanBeMarked()
-        ' Mono's ListView keeps a check that ItemCheck turns down, so these look at the marks.
         Dim store As String = NewStore("Sales", "TEST Items", "TEST Old")
         File.WriteAllText(Path.Combine(store, "TEST Old", RegItem), "")
         Dim form As InstAllForm = OpenMainForm()
         Dim items As ListView.ListViewItemCollection = form.ListView3.Items
-        ' Not installed: a registration can only be marked for removal.
-        items(1).Checked = True
+        ' Not installed: a registration can only be marked for removal, a check is refused.
+        ClickCheckBox(form.ListView3, 1)
+        Assert.False(items(1).Checked)
         Assert.NotEqual(Color.Red, items(1).ForeColor)
         Assert.False(form.btnChange.Enabled)
-        items(2).Checked = False
+        ClickCheckBox(form.ListView3, 2)
+        Assert.False(items(2).Checked)
         Assert.Equal(Color.Red, items(2).ForeColor)
         Assert.True(form.btnChange.Enabled)
 
         Install(form).cmdRefreshFolders.PerformClick()
-        Answering(Sub(d) d.DialogResult = DialogResult.OK, Sub() items(0).Checked = True)
+        Answering(Sub(d) d.DialogResult = DialogResult.OK, Sub() ClickCheckBox(form.ListView3, 0))
+        Assert.False(items(0).Checked)
         Assert.NotEqual(Color.Red, items(0).ForeColor)
         Assert.False(form.btnChange.Enabled)
-        items(1).Checked = True
+        ClickCheckBox(form.ListView3, 1)
+        Assert.True(items(1).Checked)
         Assert.Equal(Color.Red, items(1).ForeColor)
         Assert.True(form.btnChange.Enabled)
 

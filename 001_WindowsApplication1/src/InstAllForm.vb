@@ -991,11 +991,13 @@ L0:
                         Me.btnChange.Enabled = True
                     End If
                     e.NewValue = CheckState.Unchecked
+                    BeginInvoke(New Action(Of ListViewItem)(AddressOf UncheckRefused), li)
                 ElseIf li.Font.Bold = False Then 'Mailbox is not enabled in this demo version 
                     If li.Checked = False Then
                         MsgBox("Sorry, only mailboxes shown in bold are enabled in this demo version." & vbCrLf & "See Readme.txt for detailed information.", MsgBoxStyle.Exclamation, Me.Text)
                     End If
                     e.NewValue = CheckState.Unchecked
+                    BeginInvoke(New Action(Of ListViewItem)(AddressOf UncheckRefused), li)
                 Else
                     ' Red marks the row as pending for subRegister. Toggling back does not clear
                     ' the red, so an unchanged row may still be processed.
@@ -1006,6 +1008,16 @@ L0:
             End If
             blnInteractive = True
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Mono sets a clicked box after ItemCheck whatever e.NewValue says, so a refused check is put
+    ''' back once the click is done. On .NET the box is unchecked already.
+    ''' </summary>
+    Private Sub UncheckRefused(ByVal li As ListViewItem)
+        blnInteractive = False
+        li.Checked = False
+        blnInteractive = True
     End Sub
 
     Private Sub btnChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChange.Click
