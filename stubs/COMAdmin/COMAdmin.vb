@@ -24,6 +24,11 @@ Public Class COMAdminCatalogObject
         Next
     End Sub
 
+    ''' <summary>The name of an application's collection of components, as its lines begin.</summary>
+    Friend Function ComponentsName() As String
+        Return "Components" & vbTab & CStr(Value("ID"))
+    End Function
+
     Friend Function Fields() As String
         Return String.Join(vbTab, mValues.Select(Function(v) v.Key & vbTab & CStr(v.Value)))
     End Function
@@ -69,7 +74,7 @@ Public Class COMAdminCatalogCollection
     Public Function GetCollection(ByVal collectionName As String, ByVal objectKey As Object) As Object
         Dim app As COMAdminCatalogObject = mItems.Find(Function(a) String.Compare(CStr(a.Value("ID")), CStr(objectKey), True) = 0)
         If app Is Nothing OrElse collectionName <> "Components" Then Throw New ArgumentException("No collection " & collectionName & " for " & CStr(objectKey))
-        Return New COMAdminCatalogCollection("Components" & vbTab & CStr(app.Value("ID")))
+        Return New COMAdminCatalogCollection(app.ComponentsName())
     End Function
 
     Public Sub Populate()
@@ -104,7 +109,7 @@ Public Class COMAdminCatalogCollection
     ''' </summary>
     Public Function SaveChanges() As Integer
         Dim others As IEnumerable(Of String) = ReadCatalog().Where(Function(l) Not l.StartsWith(mPrefix))
-        If mPrefix = "Applications" & vbTab Then others = others.Where(Function(l) mItems.Exists(Function(a) l.StartsWith("Components" & vbTab & CStr(a.Value("ID")) & vbTab)))
+        If mPrefix = "Applications" & vbTab Then others = others.Where(Function(l) mItems.Exists(Function(a) l.StartsWith(a.ComponentsName() & vbTab)))
         File.WriteAllLines(CatalogFile(), others.Concat(mItems.Select(Function(o) mPrefix & o.Fields())))
         Return mItems.Count
     End Function
@@ -134,7 +139,7 @@ Public Class COMAdminCatalog
         Dim app As COMAdminCatalogObject = FindApplication(bstrApplIdOrName)
         Dim dll As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, bstrDLL)
         If Not File.Exists(dll) Then Throw New FileNotFoundException("The file " & bstrDLL & " was not found.", dll)
-        Dim components As New COMAdminCatalogCollection("Components" & vbTab & CStr(app.Value("ID")))
+        Dim components As New COMAdminCatalogCollection(app.ComponentsName())
         For Each t As Type In Assembly.LoadFrom(dll).GetTypes()
             If t.IsDefined(GetType(ComClassAttribute), False) Then CType(components.Add(), COMAdminCatalogObject).Value("Name") = t.FullName
         Next
