@@ -9,9 +9,9 @@ Module basIniFile
                                       ByVal lpKeyName As String, _
                                       ByVal lpDefault As String, _
                                       ByVal lpbuffurnedString As String, _
-                                      ByVal nBuffSize As Long, _
+                                      ByVal nBuffSize As Integer, _
                                       ByVal lpFileName As String) _
-                                      As Long
+                                      As Integer
 
     Private Declare Function WritePrivateProfileString Lib "kernel32" _
     Alias "WritePrivateProfileStringA" ( _
@@ -19,7 +19,7 @@ Module basIniFile
                                         ByVal lpKeyName As String, _
                                         ByVal lpString As String, _
                                         ByVal lpFileName As String) _
-                                        As Long
+                                        As Integer
 
     ''' <summary>
     ''' Callers set this, but the Profile routines use their own sIniFile parameter and never read

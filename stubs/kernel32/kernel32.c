@@ -77,8 +77,8 @@ static int is_key(const char *line, const char *end, const char **ks, const char
     return 1;
 }
 
-long GetPrivateProfileStringA(const char *section, const char *key, const char *def,
-                              char *buffer, int size, const char *file)
+unsigned int GetPrivateProfileStringA(const char *section, const char *key, const char *def,
+                                      char *buffer, int size, const char *file)
 {
     char *text = (section && key) ? read_file(file) : NULL;
     const char *value = def ? def : "", *value_end = value + strlen(value);
@@ -110,8 +110,8 @@ long GetPrivateProfileStringA(const char *section, const char *key, const char *
     return n;
 }
 
-long WritePrivateProfileStringA(const char *section, const char *key, const char *value,
-                                const char *file)
+int WritePrivateProfileStringA(const char *section, const char *key, const char *value,
+                               const char *file)
 {
     char *text, *out = NULL;
     size_t out_len = 0;
