@@ -277,6 +277,16 @@ Public Class SetupProgramTests
         Assert.False(File.Exists(Path.Combine(store, "TEST Items", RegItem)))
         Assert.Contains(CurrentUser() & vbTab & "Editor", File.ReadAllLines(permissions))
         Assert.Equal("", form.txtErr.Text)
+
+        ' A typographic quote in a folder's name is a quote to the shell as well.
+        Dim quoted As String = Path.Combine(store, "TEST O" & ChrW(&H2019) & "Neil")
+        Directory.CreateDirectory(quoted)
+        File.WriteAllText(Path.Combine(quoted, ".permissions"), CurrentUser() & vbTab & "Editor" & vbLf)
+        form.cmdRefreshFolders.PerformClick()
+        form.ListView3.Items(1).Checked = True
+        form.btnChange.PerformClick()
+        Assert.True(File.Exists(Path.Combine(quoted, RegItem)))
+        Assert.Equal({CurrentUser() & vbTab & "Editor"}, File.ReadAllLines(Path.Combine(quoted, ".permissions")))
         form.Close()
     End Sub
 

@@ -870,12 +870,15 @@ L0:
 
     Function GetCurrentRights(ByVal strPFname As String) As Collections.ObjectModel.Collection(Of System.Management.Automation.PSObject)
         Dim res As Collections.ObjectModel.Collection(Of System.Management.Automation.PSObject) = Nothing
-        Dim strCommand As String
-        ' Single quotes in the folder and user names are doubled for the PowerShell literal. The
-        ' leading "\" roots the identity, so "Sales\EU" becomes '\Sales\EU'.
-        strCommand = "Get-PublicFolderClientPermission -Identity '\" & Replace(strPFname, "'", "''") & "' -User '" & Replace(sCU, "'", "''") & "'"
+        Dim cmd As New System.Management.Automation.Runspaces.Command("Get-PublicFolderClientPermission")
+        Dim p As System.Management.Automation.Runspaces.Pipeline = Me.r.CreatePipeline()
+        ' Parameters are passed as objects, so no quote in the folder or user name reaches the
+        ' shell. The leading "\" roots the identity, so "Sales\EU" becomes "\Sales\EU".
+        cmd.Parameters.Add(New System.Management.Automation.Runspaces.CommandParameter("Identity", "\" & strPFname))
+        cmd.Parameters.Add(New System.Management.Automation.Runspaces.CommandParameter("User", sCU))
+        p.Commands.Add(cmd)
         results = Nothing
-        results = ri.Invoke(strCommand)
+        results = p.Invoke()
         ' Returns the whole collection only when the first entry carries AccessRights, and Nothing
         ' otherwise. The form-level results field is overwritten as a side effect.
         If results.Count > 0 Then
@@ -916,10 +919,14 @@ L0:
     End Sub
     Sub SetOwner(ByVal strPFname As String)
         On Error Resume Next
-        Dim strCommand As String
-        strCommand = "Add-PublicFolderClientPermission -Identity '\" & Replace(strPFname, "'", "''") & "' -User '" & Replace(sCU, "'", "''") & "' -AccessRights Owner"
+        Dim cmd As New System.Management.Automation.Runspaces.Command("Add-PublicFolderClientPermission")
+        Dim p As System.Management.Automation.Runspaces.Pipeline = Me.r.CreatePipeline()
+        cmd.Parameters.Add(New System.Management.Automation.Runspaces.CommandParameter("Identity", "\" & strPFname))
+        cmd.Parameters.Add(New System.Management.Automation.Runspaces.CommandParameter("User", sCU))
+        cmd.Parameters.Add(New System.Management.Automation.Runspaces.CommandParameter("AccessRights", "Owner"))
+        p.Commands.Add(cmd)
         results = Nothing
-        results = ri.Invoke(strCommand)
+        results = p.Invoke()
 
     End Sub
     Sub ClearOwner(ByVal strPFname As String)

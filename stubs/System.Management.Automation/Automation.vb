@@ -38,9 +38,14 @@ Namespace System.Management.Automation
         End Function
     End Class
 
-    ''' <summary>Runs command lines such as "Get-PublicFolder -Recurse" or "Add-X -Name 'O''Neil' -Flag".</summary>
+    ''' <summary>
+    ''' Runs command lines such as "Get-PublicFolder -Recurse" or "Add-X -Name 'O''Neil' -Flag". As in
+    ''' PowerShell, the typographic single quotes delimit a literal too.
+    ''' </summary>
     Public Class RunspaceInvoke
         Implements IDisposable
+
+        Private Const Quotes As String = "'" & ChrW(&H2018) & ChrW(&H2019) & ChrW(&H201A) & ChrW(&H201B)
 
         Public Sub New(ByVal runspace As Runspaces.Runspace)
         End Sub
@@ -52,12 +57,12 @@ Namespace System.Management.Automation
             Do While i < script.Length
                 If script(i) = " "c Then
                     i += 1
-                ElseIf script(i) = "'"c Then
+                ElseIf Quotes.IndexOf(script(i)) >= 0 Then
                     Dim value As New Global.System.Text.StringBuilder
                     i += 1
                     Do While i < script.Length
-                        If script(i) = "'"c Then
-                            If i + 1 >= script.Length OrElse script(i + 1) <> "'"c Then Exit Do
+                        If Quotes.IndexOf(script(i)) >= 0 Then
+                            If i + 1 >= script.Length OrElse Quotes.IndexOf(script(i + 1)) < 0 Then Exit Do
                             i += 1
                         End If
                         value.Append(script(i))
