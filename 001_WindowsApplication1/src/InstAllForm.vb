@@ -273,7 +273,10 @@ Public Class InstAllForm
         str = sParentUrl
         cn.Provider = "ExOLEDB.DataSource"
         cn.Open(str, "", "", -1)
-        str = sParentUrl & "/" & SubFolderName & "/" & sName
+        If Len(SubFolderName) > 0 Then
+            str = str & "/" & SubFolderName
+        End If
+        str = str & "/" & sName
         rd.Open(str, cn, ADODB.ConnectModeEnum.adModeRead, ADODB.RecordCreateOptionsEnum.adFailIfNotExists)
 
         CheckRegItemExists = 1

@@ -38,14 +38,15 @@ Namespace Interop.adodb
             Return New COMException("The object " & url & " was not found.", NotFound)
         End Function
 
-        ''' <summary>The URL with / between its parts and no empty parts.</summary>
+        ''' <summary>The URL with / between its parts. An empty part names no folder.</summary>
         Public Function Canonical(ByVal url As String) As String
             Dim s As String = url.Replace("\"c, "/"c)
             Dim i As Integer = s.IndexOf("://")
-            Dim parts() As String = s.Substring(i + 3).Split(New Char() {"/"c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim parts() As String = s.Substring(i + 3).Split("/"c)
             If i < 1 OrElse parts.Length < 2 OrElse String.Compare(parts(1), "public", True) <> 0 Then
                 Throw New COMException("Not a public folder URL: " & url, NotFound)
             End If
+            If Array.IndexOf(parts, "", 1) > 0 Then Throw NotFoundError(url)
             Return s.Substring(0, i + 3) & String.Join("/", parts)
         End Function
 
