@@ -142,6 +142,9 @@ Public Class SetupProgramTests
                                            Assert.Equal("IPM.Task", rule.ComboSMTPHeaders.Text)
                                            Assert.Equal("IPM.Note", rule.ComboTargets.Text)
                                            rule.ComboTargets.Text = "IPM.Appointment"
+                                           ' Coming back to the dialog keeps the edit.
+                                           Raise(rule, "OnActivated", EventArgs.Empty)
+                                           Assert.Equal("IPM.Appointment", rule.ComboTargets.Text)
                                            rule.cmdOK.PerformClick()
                                        End Sub, Sub() form.cmdEdit.PerformClick())
         Assert.Equal("Edit Rule", dialog.Text)

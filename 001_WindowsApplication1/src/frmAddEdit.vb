@@ -12,17 +12,20 @@ Public Class frmAddEdit
     Public sComboAction As String
     Public sComboTargets As String
     Public stxtEmailAddresses As String
+    Public blnNotFirstTime As Boolean
 
     Private Sub frmAddEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
     End Sub
 
     ''' <summary>
-    ''' Runs on every activation, not only the first showing, and picks New or Edit mode from the
-    ''' form caption. blnRealClick is off while the fields are filled in code, so those changes
-    ''' don't count as user edits.
+    ''' Runs on the first activation of each showing, not when the user comes back to the form, and
+    ''' picks New or Edit mode from the form caption. blnRealClick is off while the fields are
+    ''' filled in code, so those changes don't count as user edits.
     ''' </summary>
     Private Sub frmAddEdit_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+        If blnNotFirstTime Then Exit Sub
+        blnNotFirstTime = True
         blnRealClick = False
         If Me.Text = "New Rule" Then
             ComboSMTPHeaders.Text = ComboSMTPHeaders.Items.Item(0).ToString
@@ -56,6 +59,11 @@ Public Class frmAddEdit
 
     Private Sub frmAddEdit_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         blnExit = True
+    End Sub
+
+    Private Sub frmAddEdit_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        ' The next showing sets the fields up again.
+        blnNotFirstTime = False
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
