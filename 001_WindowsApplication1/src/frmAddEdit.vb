@@ -106,7 +106,7 @@ Public Class frmAddEdit
             lvi = Nothing
         Else
             'Check if an Item is selected 
-            If Not InstAllForm.ListView2.SelectedItems(0) Is Nothing Then
+            If InstAllForm.ListView2.SelectedItems.Count > 0 Then
 
                 With InstAllForm.ListView2.SelectedItems(0)
                     lvItem = InstAllForm.ListView2.SelectedItems(0)
