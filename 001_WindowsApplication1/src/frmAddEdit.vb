@@ -153,7 +153,8 @@ Public Class frmAddEdit
         Me.ComboTargets.Visible = True
     End Sub
     ''' <summary>
-    ''' OK is enabled only when both the original class and the target text are non-blank.
+    ''' OK is enabled only when both the original class and the target text are non-blank; a
+    ''' "delete" rule needs no target.
     ''' </summary>
     Sub SetcmdOK()
         Dim blnChanged As Boolean
@@ -162,7 +163,7 @@ Public Class frmAddEdit
 
         blnChanged = blnChanged1 Or blnChanged2 Or blnChanged3 Or blnChanged4 Or blnChanged5
         blnNotBlankName = (Not (Trim$(ComboSMTPHeaders.Text) = ""))
-        blnNotBlankTarget = (Not (Trim$(ComboTargets.Text) = ""))
+        blnNotBlankTarget = (Not (Trim$(ComboTargets.Text) = "")) Or ComboAction.Text = "delete"
 
         If blnNotBlankName And blnNotBlankTarget Then
             cmdOK.Enabled = True
