@@ -628,7 +628,6 @@ L0:
         Dim MyStyle As MsgBoxStyle
         Dim MyRes As MsgBoxResult
         MyStyle = MsgBoxStyle.YesNo Or _
-                  MsgBoxStyle.Critical Or _
                   MsgBoxStyle.DefaultButton2 Or _
                   MsgBoxStyle.Question
         If ListView2.SelectedItems.Count = 0 Then
@@ -655,7 +654,6 @@ L0:
         Dim MyRes As MsgBoxResult
         Dim MyStyle As MsgBoxStyle
         MyStyle = MsgBoxStyle.YesNo Or _
-                  MsgBoxStyle.Critical Or _
                   MsgBoxStyle.DefaultButton2 Or _
                   MsgBoxStyle.Question
         MyRes = MsgBox("Are you sure you want to delete all rules?", MyStyle, Me.Text)
