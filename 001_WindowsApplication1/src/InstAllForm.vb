@@ -106,6 +106,7 @@ Public Class InstAllForm
             ' The global catalog host name becomes the search root for later directory queries.
             strComputer = startingPoint.Properties("dnshostname").Value.ToString()
             strSearchRoot = "GC://" & strComputer
+            startingPoint.Dispose()
             startingPoint = Nothing
         End If
 
