@@ -60,7 +60,8 @@ Public Class InstAllForm
         Dim sComputerName As New Object
         Dim iInstr As Integer
         ' With Resume Next, a failing step such as loading the snap-in does not stop the load.
-        ' Later members like ri or strSearchRoot may then be left unset.
+        ' Later members like ri or strSearchRoot may then be left unset; a shell that fails to
+        ' load is reported in the error box.
         On Error Resume Next
         Me.Show()
         Me.StatusStrip1.Update()
@@ -74,6 +75,7 @@ Public Class InstAllForm
         r = System.Management.Automation.Runspaces.RunspaceFactory.CreateRunspace(rc)
         r.Open()
         ri = New System.Management.Automation.RunspaceInvoke(r)
+        If Err.Number <> 0 Then txtErr.Text = "[" & Now & "] Form1_Load - ERROR: " & Err.Number & " " & Err.Description & vbCrLf & vbCrLf & txtErr.Text
 
         blnBatchMode = False
         Dim strParam As String = Command()
