@@ -396,6 +396,12 @@ L0:
         rd.Close()
         cn.CommitTrans()
 L0:
+        If rd.State <> ADODB.ObjectStateEnum.adStateClosed Then rd.Close()
+        If cn.State Then
+            ' A failure after BeginTrans leaves the transaction open: it is rolled back.
+            If Err.Number <> 0 Then cn.RollbackTrans()
+            cn.Close()
+        End If
         If Err.Number = 0 Then
             ' Returns the full item URL on success and "" on any failure. Callers use Len(result)
             ' > 0 as the success test.
@@ -439,6 +445,8 @@ L0:
         rd.DeleteRecord(str & "/" & itemName)
 
 L0:
+        If rd.State <> ADODB.ObjectStateEnum.adStateClosed Then rd.Close()
+        If cn.State Then cn.Close()
         rd = Nothing
         cn = Nothing
         If Err.Number <> 0 Then

@@ -81,12 +81,15 @@ Namespace Interop.adodb
             mState = ObjectStateEnum.adStateClosed
         End Sub
 
-        ''' <summary>Each Fields.Update is saved at once, so a transaction has nothing to hold.</summary>
+        ''' <summary>Each Fields.Update is saved at once, so a transaction has nothing to hold or undo.</summary>
         Public Function BeginTrans() As Integer
             Return 1
         End Function
 
         Public Sub CommitTrans()
+        End Sub
+
+        Public Sub RollbackTrans()
         End Sub
     End Class
 
