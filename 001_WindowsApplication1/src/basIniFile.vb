@@ -15,7 +15,7 @@ Module basIniFile
     Private Declare Function GetPrivateProfileString _
         Lib "kernel32" Alias "GetPrivateProfileStringA" _
         (ByVal lpSectionName As String, ByVal lpKeyName As String, _
-        ByVal lpDefault As String, ByVal lpbuffurnedString As String, _
+        ByVal lpDefault As String, ByVal lpReturnedString As String, _
         ByVal nBuffSize As Integer, ByVal lpFileName As String) _
         As Integer
 
