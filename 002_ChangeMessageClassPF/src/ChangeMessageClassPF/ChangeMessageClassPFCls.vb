@@ -40,7 +40,7 @@ Namespace ChangeMessageClassPF
         Dim pEvtinfo As exoledb.IExStoreDispEventInfo = pEventInfo
         Dim rec As Record
         Dim strTmp As String
-        Dim sReply As String
+        Dim sFolderName As String
         rec = pEvtinfo.EventRecord()
         evtReg = CType(pEventInfo, exoledb.IExStoreEventRegistrationURL)
 
@@ -57,9 +57,9 @@ Namespace ChangeMessageClassPF
             ' This is the folder's own name, e.g. "Test Items" from ".../Public Folders/Test
             ' Items".
             i = InStrRev(rec.ParentURL, "/")
-            sReply = ""
+            sFolderName = ""
             If (i > 0) Then
-                sReply = (Trim(Mid(rec.ParentURL, i + 1)) + "")
+                sFolderName = (Trim(Mid(rec.ParentURL, i + 1)) + "")
             End If
 
             ' Deletion runs only when flag 16777216 is set, and conversion only when 33554432 is
@@ -72,8 +72,8 @@ Namespace ChangeMessageClassPF
                         Dim strTmpMsgCl As String
 
                         rRecord = rec
-                        If (Len(sReply) > 0) Then
-                            If (InStr(1, sReply, "test", CompareMethod.Text) > 0) Then ' if the lable contains "test"
+                        If (Len(sFolderName) > 0) Then
+                            If (InStr(1, sFolderName, "test", CompareMethod.Text) > 0) Then ' if the folder name contains "test"
                                 ' Rules are reread on each save, so INI edits apply without
                                 ' restarting the component.
                                 RestoreSettings()
