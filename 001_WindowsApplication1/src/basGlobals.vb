@@ -45,7 +45,7 @@ Module basGlobals
         End If
         LV.Sort()
         Dim cl As ColumnHeader
-        Dim vbBool As Boolean
+        Dim blnSelected As Boolean
         For Each cl In LV.Columns
             ' Only the clicked column gets an arrow, and the empty key clears it on every other
             ' column.
@@ -55,11 +55,11 @@ Module basGlobals
                 Else
                     cl.ImageKey = "downarrow"
                 End If
-                vbBool = False
+                blnSelected = False
                 If LV.SelectedItems.Count > 0 Then
-                    vbBool = LV.SelectedItems(0).Selected
+                    blnSelected = LV.SelectedItems(0).Selected
                 End If
-                If vbBool Then LV.SelectedItems(0).EnsureVisible()
+                If blnSelected Then LV.SelectedItems(0).EnsureVisible()
             Else
                 cl.ImageKey = ""
             End If
