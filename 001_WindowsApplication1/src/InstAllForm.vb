@@ -470,18 +470,14 @@ L0:
         txtIdent.Text = sRes
     End Sub
 
-    'Returns short user name without domain name it the current user
+    'Returns short user name without domain name of the current user
     Private Function GetUserName() As String
-        Dim sRes As String
-        sRes = Environment.UserName
-        Return sRes
+        Return Environment.UserName
     End Function
 
     'Returns NETBIOS domain name of the domain the current user belongs to.
     Private Function GetDomainNetBIOSName() As String
-        Dim sRes As String
-        sRes = Environment.UserDomainName
-        Return sRes
+        Return Environment.UserDomainName
     End Function
 
 
