@@ -790,8 +790,8 @@ L0:
     Sub subRegister()
         ' This local deliberately shadows the form-level results field. ClearRights, SetOwner,
         ' ClearOwner and RestoreRights all overwrite the field, so the rights saved from
-        ' GetCurrentRights survive only because they are held here. Renaming this local to
-        ' anything else would let those calls replace the saved rights.
+        ' GetCurrentRights survive only because they are held here. Without this local, those
+        ' calls would replace the saved rights.
         Dim results As Collections.ObjectModel.Collection(Of System.Management.Automation.PSObject)
         Dim res As Integer
         Dim i As Integer
